@@ -88,6 +88,7 @@ Partial Class Form1
         '
         'Timer2
         '
+        Me.Timer2.Enabled = True
         Me.Timer2.Interval = 50000
         '
         'PanelHeader

@@ -3,7 +3,7 @@ Imports System.ComponentModel
 Imports System.Management
 Imports AutoUpdaterDotNET
 Public Class Form1
-    Public objcon As New SqlClient.SqlConnection("Password=<password>;Persist Security Info=True;User ID=sa;Initial Catalog=SysproCompanyA;Data Source=203.0.113.7\GBSQLSERVER")
+    Public objcon As New SqlClient.SqlConnection(My.Settings.SysproConnection)
     Public dr As SqlDataReader
     Public com As SqlCommand
 
@@ -124,7 +124,7 @@ Public Class Form1
         If invoiceSysA.State = 1 Then
             invoiceSysA.Close()
         End If
-        invoiceSysA.Open("Provider=SQLOLEDB.1;Password=<password>;Persist Security Info=True;User ID=sa;Initial Catalog=SysproCompanyA;Data Source=203.0.113.7\GBSQLSERVER")
+        invoiceSysA.Open(My.Settings.SysproOleDbConnection)
     End Sub
     Sub invalidDetailCheck()
         logSysA()
@@ -729,7 +729,7 @@ order by SalesOrderLine", objcon)
     End Sub
     Private Sub Form1_Load(sender As Object, e As EventArgs) Handles MyBase.Load
         Dim localTime As DateTime = DateTime.Now
-        Dim remoteTime As DateTime = GetRemoteTime("203.0.113.7")
+        Dim remoteTime As DateTime = GetRemoteTime(My.Settings.TimeServer)
 
         If remoteTime <> Nothing Then
             Dim timeDifference As TimeSpan = remoteTime - localTime
@@ -744,7 +744,7 @@ order by SalesOrderLine", objcon)
         AutoUpdater.ShowSkipButton = False
         AutoUpdater.Mandatory = True
         AutoUpdater.UpdateMode = Mode.Forced
-        AutoUpdater.Start("http://203.0.113.8/printingupdate/update.xml")
+        AutoUpdater.Start(My.Settings.UpdateUrl)
 
         Label4.Text = "Waiting for extraction..."
 
@@ -762,7 +762,7 @@ order by SalesOrderLine", objcon)
         If invoicelistdata.State = 1 Then
             invoicelistdata.Close()
         End If
-        invoicelistdata.Open("Provider=SQLOLEDB.1;Password=<password>;Persist Security Info=True;User ID=sa;Initial Catalog=GBDATA;Data Source=203.0.113.7\GBSQLSERVER")
+        invoicelistdata.Open(My.Settings.GBDataOleDbConnection)
     End Sub
 
     Private Sub Button1_Click(sender As Object, e As EventArgs) Handles Button1.Click

@@ -3,7 +3,7 @@ Imports System.Data.SqlClient
 
 Public Class Reprint
 
-    Public objcon As New SqlClient.SqlConnection("Password=YOUR_PASSWORD;Persist Security Info=True;User ID=sa;Initial Catalog=SysproCompanyA;Data Source=203.0.113.7\SQLSERVER")
+    Public objcon As New SqlClient.SqlConnection(My.Settings.ReprintConnection)
     Public dr As SqlDataReader
     Public com As SqlCommand
 

@@ -1,0 +1,229 @@
+-- Stand-in for Microsoft SQL Server, used because SQL Server can't be had on these machines:
+-- the SYSPRO company database SysproCompanyA, with just the tables and columns the program reads, and sample data.
+-- Invoices 100001 (MN), 100002 (MN) and 100003 (SP) are complete; 100004 (SP) has a stock line without a
+-- serial (no SorDetailSerRep row), so the program sets it aside as invalid.
+
+CREATE TABLE [dbo].[ArTrnDetail] (
+    [Invoice] NVARCHAR(20) NOT NULL,
+    [InvoiceDate] DATETIME NOT NULL,
+    [DocumentType] NVARCHAR(1) NOT NULL,
+    [SalesOrder] NVARCHAR(20) NOT NULL,
+    [SalesOrderLine] INT NOT NULL,
+    [Customer] NVARCHAR(15) NOT NULL,
+    [StockCode] NVARCHAR(30) NOT NULL,
+    [Branch] NVARCHAR(10) NOT NULL,
+    [CustomerPoNumber] NVARCHAR(30) NULL,
+    [ProductClass] NVARCHAR(20) NULL,
+    [QtyInvoiced] DECIMAL(18,4) NOT NULL,
+    [NetSalesValue] DECIMAL(18,4) NOT NULL,
+    [TaxCode] NVARCHAR(3) NULL,
+    [TaxValue] DECIMAL(18,4) NOT NULL,
+    [DiscValue] DECIMAL(18,4) NOT NULL,
+    [Register] INT NULL,
+    [TrnYear] INT NULL,
+    [TrnMonth] INT NULL
+);
+
+CREATE TABLE [dbo].[ArTrnSummary] (
+    [Invoice] NVARCHAR(20) NOT NULL,
+    [InvoiceDate] DATETIME NOT NULL,
+    [DocumentType] NVARCHAR(1) NOT NULL,
+    [SalesOrder] NVARCHAR(20) NOT NULL,
+    [Customer] NVARCHAR(15) NOT NULL,
+    [Branch] NVARCHAR(10) NOT NULL,
+    [TermsCode] NVARCHAR(2) NULL,
+    [DiscValue] DECIMAL(18,4) NULL,
+    [Register] INT NULL,
+    [TrnYear] INT NULL,
+    [TrnMonth] INT NULL
+);
+
+CREATE TABLE [dbo].[SorMaster] (
+    [SalesOrder] NVARCHAR(20) NOT NULL PRIMARY KEY,
+    [EntrySystemDate] DATETIME NULL,
+    [OrderStatus] NVARCHAR(1) NOT NULL,
+    [Branch] NVARCHAR(10) NULL,
+    [CustomerName] NVARCHAR(50) NULL,
+    [CustomerPoNumber] NVARCHAR(30) NULL,
+    [OrderDate] DATETIME NULL,
+    [ReqShipDate] DATETIME NULL,
+    [ShipAddress1] NVARCHAR(40) NULL,
+    [ShipAddress2] NVARCHAR(40) NULL,
+    [ShipAddress3] NVARCHAR(40) NULL,
+    [ShipAddress4] NVARCHAR(40) NULL,
+    [ShippingInstrs] NVARCHAR(100) NULL,
+    [SpecialInstrs] NVARCHAR(100) NULL
+);
+
+CREATE TABLE [dbo].[SorMasterRep] (
+    [SalesOrder] NVARCHAR(20) NOT NULL,
+    [InvoiceNumber] NVARCHAR(20) NOT NULL,
+    [EntInvoice] NVARCHAR(20) NULL,
+    [EntrySystemDate] DATETIME NULL,
+    [Salesperson] NVARCHAR(20) NULL,
+    [OrderDate] DATETIME NULL,
+    [ReqShipDate] DATETIME NULL,
+    [ShipAddr1] NVARCHAR(40) NULL,
+    [ShipAddr2] NVARCHAR(40) NULL,
+    [ShipAddr3] NVARCHAR(40) NULL,
+    [ShipAddr4] NVARCHAR(40) NULL,
+    [CustomerName] NVARCHAR(50) NULL
+);
+
+CREATE TABLE [dbo].[SorMasterText] (
+    [SalesOrder] NVARCHAR(20) NOT NULL,
+    [TextLine] NVARCHAR(100) NULL
+);
+
+CREATE TABLE [dbo].[SorDetailRep] (
+    [SalesOrder] NVARCHAR(20) NOT NULL,
+    [SalesOrderLine] INT NOT NULL,
+    [Invoice] NVARCHAR(20) NOT NULL,
+    [LineType] NVARCHAR(1) NOT NULL,
+    [StockDescription] NVARCHAR(50) NULL,
+    [Warehouse] NVARCHAR(10) NULL,
+    [OrderQty] DECIMAL(18,4) NULL,
+    [ShipQty] DECIMAL(18,4) NULL,
+    [OrderUom] NVARCHAR(10) NULL,
+    [Price] DECIMAL(18,4) NULL,
+    [TaxCode] NVARCHAR(3) NULL,
+    [PromotionCode] NVARCHAR(10) NULL,
+    [Comment] NVARCHAR(100) NULL
+);
+
+CREATE TABLE [dbo].[SorDetailSerRep] (
+    [SalesOrder] NVARCHAR(20) NOT NULL,
+    [SalesOrderLine] INT NOT NULL,
+    [Invoice] NVARCHAR(20) NOT NULL,
+    [Serial] NVARCHAR(50) NOT NULL,
+    [StockQtyToShip] DECIMAL(18,4) NOT NULL
+);
+
+CREATE TABLE [dbo].[InvSerialHead] (
+    [Serial] NVARCHAR(50) NOT NULL,
+    [Warehouse] NVARCHAR(10) NOT NULL,
+    [StockCode] NVARCHAR(30) NOT NULL,
+    [ExpiryDate] DATETIME NULL
+);
+
+CREATE TABLE [dbo].[InvMaster] (
+    [StockCode] NVARCHAR(30) NOT NULL PRIMARY KEY,
+    [Description] NVARCHAR(50) NULL,
+    [ProductClass] NVARCHAR(20) NULL,
+    [UserField5] NVARCHAR(10) NULL
+);
+
+CREATE TABLE [dbo].[ArCustomer] (
+    [Customer] NVARCHAR(15) NOT NULL PRIMARY KEY,
+    [Name] NVARCHAR(50) NULL,
+    [Salesperson] NVARCHAR(20) NULL,
+    [TaxStatus] NVARCHAR(1) NULL,
+    [CompanyTaxNumber] NVARCHAR(20) NULL,
+    [SoldToAddr1] NVARCHAR(40) NULL,
+    [SoldToAddr2] NVARCHAR(40) NULL,
+    [SoldToAddr3] NVARCHAR(40) NULL,
+    [SoldToAddr4] NVARCHAR(40) NULL,
+    [Email] NVARCHAR(50) NULL,
+    [InvDiscCode] NVARCHAR(10) NULL
+);
+
+CREATE TABLE [dbo].[ArCustomer+] (
+    [Customer] NVARCHAR(15) NOT NULL PRIMARY KEY,
+    [Whtflag] NVARCHAR(1) NULL
+);
+
+CREATE TABLE [dbo].[SalSalesperson] (
+    [Branch] NVARCHAR(10) NOT NULL,
+    [Salesperson] NVARCHAR(20) NOT NULL,
+    [Name] NVARCHAR(50) NULL,
+    PRIMARY KEY ([Branch], [Salesperson])
+);
+
+CREATE TABLE [dbo].[TblArTerms] (
+    [TermsCode] NVARCHAR(2) NOT NULL PRIMARY KEY,
+    [Description] NVARCHAR(50) NULL
+);
+
+CREATE TABLE [dbo].[TpmTransaction] (
+    [Invoice] NVARCHAR(20) NOT NULL,
+    [LineNumber] INT NOT NULL,
+    [PromotionCode] NVARCHAR(10) NOT NULL,
+    [Amount] DECIMAL(18,4) NULL
+);
+
+CREATE TABLE [dbo].[TpmPromotion] (
+    [PromotionCode] NVARCHAR(10) NOT NULL PRIMARY KEY,
+    [Description] NVARCHAR(50) NULL
+);
+
+INSERT INTO [dbo].[ArCustomer] VALUES
+    (N'C001', N'ALPHA PHARMACY INC.', N'S01', N'N', N'123-456-789-000', N'12 RIZAL AVENUE', N'POBLACION', N'MUNTINLUPA CITY', N'METRO MANILA', N'orders@alpha.example', N''),
+    (N'C002', N'BETA DRUGSTORE', N'S02', N'E', N'987-654-321-000', N'45 NATIONAL HIGHWAY', N'LANDAYAN', N'SAN PEDRO', N'LAGUNA', N'buying@beta.example', N'D5');
+
+INSERT INTO [dbo].[ArCustomer+] VALUES (N'C001', N'Y'), (N'C002', N'N');
+
+INSERT INTO [dbo].[SalSalesperson] VALUES
+    (N'MN', N'S01', N'JUAN DELA CRUZ'), (N'MN', N'S02', N'MARIA SANTOS'),
+    (N'SP', N'S01', N'JUAN DELA CRUZ'), (N'SP', N'S02', N'MARIA SANTOS');
+
+INSERT INTO [dbo].[TblArTerms] VALUES (N'00', N'CASH'), (N'30', N'30 DAYS'), (N'60', N'60 DAYS');
+
+INSERT INTO [dbo].[InvMaster] VALUES
+    (N'AMOX500', N'AMOXICILLIN 500MG CAPSULE', N'ETH', N''),
+    (N'PARA500', N'PARACETAMOL 500MG TABLET', N'OTC', N''),
+    (N'CETI10', N'CETIRIZINE 10MG TABLET', N'OTC', N''),
+    (N'SVC-DELIV', N'DELIVERY CHARGE', N'SVC', N'1');
+
+INSERT INTO [dbo].[TpmPromotion] VALUES (N'PROMO10', N'5 PESOS OFF AMOXICILLIN');
+
+INSERT INTO [dbo].[SorMaster] VALUES
+    (N'000000000500001', '2026-01-03 09:15:00', N'9', N'MN', N'ALPHA PHARMACY INC.', N'PO-A-0101', '2026-01-03', '2026-01-05', N'12 RIZAL AVENUE', N'POBLACION', N'MUNTINLUPA CITY', N'METRO MANILA', N'DELIVER BEFORE 10AM', N'CALL BEFORE DELIVERY'),
+    (N'000000000500002', '2026-01-04 10:30:00', N'9', N'MN', N'BETA DRUGSTORE', N'PO-B-2201', '2026-01-04', '2026-01-06', N'45 NATIONAL HIGHWAY', N'LANDAYAN', N'SAN PEDRO', N'LAGUNA', N'', N''),
+    (N'000000000500003', '2026-01-05 14:00:00', N'9', N'SP', N'ALPHA PHARMACY INC.', N'PO-A-0102', '2026-01-05', '2026-01-07', N'12 RIZAL AVENUE', N'POBLACION', N'MUNTINLUPA CITY', N'METRO MANILA', N'', N''),
+    (N'000000000500004', '2026-01-06 08:45:00', N'9', N'SP', N'BETA DRUGSTORE', N'PO-B-2202', '2026-01-06', '2026-01-08', N'45 NATIONAL HIGHWAY', N'LANDAYAN', N'SAN PEDRO', N'LAGUNA', N'', N'');
+
+INSERT INTO [dbo].[SorMasterText] VALUES (N'000000000500001', N'FRAGILE');
+
+INSERT INTO [dbo].[SorMasterRep] VALUES
+    (N'000000000500001', N'000000000100001', N'MN-100001', '2026-01-03 09:15:00', N'S01', '2026-01-03', '2026-01-05', N'12 RIZAL AVENUE', N'POBLACION', N'MUNTINLUPA CITY', N'METRO MANILA', N'ALPHA PHARMACY INC.'),
+    (N'000000000500002', N'000000000100002', N'MN-100002', '2026-01-04 10:30:00', N'S02', '2026-01-04', '2026-01-06', N'45 NATIONAL HIGHWAY', N'LANDAYAN', N'SAN PEDRO', N'LAGUNA', N'BETA DRUGSTORE'),
+    (N'000000000500003', N'000000000100003', N'SP-100003', '2026-01-05 14:00:00', N'S01', '2026-01-05', '2026-01-07', N'12 RIZAL AVENUE', N'POBLACION', N'MUNTINLUPA CITY', N'METRO MANILA', N'ALPHA PHARMACY INC.'),
+    (N'000000000500004', N'000000000100004', N'SP-100004', '2026-01-06 08:45:00', N'S02', '2026-01-06', '2026-01-08', N'45 NATIONAL HIGHWAY', N'LANDAYAN', N'SAN PEDRO', N'LAGUNA', N'BETA DRUGSTORE');
+
+INSERT INTO [dbo].[SorDetailRep] VALUES
+    (N'000000000500001', 1, N'000000000100001', N'1', N'AMOXICILLIN 500MG CAPSULE', N'MN01', 10, 10, N'BOX', 12.50, N'B', N'', N''),
+    (N'000000000500001', 2, N'000000000100001', N'1', N'PARACETAMOL 500MG TABLET', N'MN01', 20, 20, N'BOX', 2.00, N'B', N'', N''),
+    (N'000000000500001', 3, N'000000000100001', N'6', N'', N'', 0, 0, N'', 0, N'', N'', N'SI: 5001 DELIVER IN THE MORNING'),
+    (N'000000000500002', 1, N'000000000100002', N'1', N'CETIRIZINE 10MG TABLET', N'MN01', 5, 5, N'BOX', 8.00, N'A', N'', N''),
+    (N'000000000500002', 2, N'000000000100002', N'1', N'DELIVERY CHARGE', N'MN01', 1, 1, N'EA', 100.00, N'B', N'', N''),
+    (N'000000000500003', 1, N'000000000100003', N'1', N'AMOXICILLIN 500MG CAPSULE', N'SP01', 4, 4, N'BOX', 12.50, N'B', N'PROMO10', N''),
+    (N'000000000500004', 1, N'000000000100004', N'1', N'PARACETAMOL 500MG TABLET', N'SP01', 3, 3, N'BOX', 2.00, N'B', N'', N'');
+
+INSERT INTO [dbo].[SorDetailSerRep] VALUES
+    (N'000000000500001', 1, N'000000000100001', N'LOT-A1001', 10),
+    (N'000000000500001', 2, N'000000000100001', N'LOT-P2001', 20),
+    (N'000000000500002', 1, N'000000000100002', N'LOT-C3001', 5),
+    (N'000000000500003', 1, N'000000000100003', N'LOT-A1002', 4);
+
+INSERT INTO [dbo].[InvSerialHead] VALUES
+    (N'LOT-A1001', N'MN01', N'AMOX500', '2027-06-30'),
+    (N'LOT-P2001', N'MN01', N'PARA500', '2027-12-31'),
+    (N'LOT-C3001', N'MN01', N'CETI10', '2027-03-31'),
+    (N'LOT-A1002', N'SP01', N'AMOX500', '2027-08-31'),
+    (N'LOT-P2002', N'SP01', N'PARA500', '2027-12-31');
+
+INSERT INTO [dbo].[TpmTransaction] VALUES (N'000000000100003', 1, N'PROMO10', 5.00);
+
+INSERT INTO [dbo].[ArTrnSummary] VALUES
+    (N'000000000100001', '2026-01-05', N'I', N'000000000500001', N'C001', N'MN', N'30', 0, 1001, 2026, 1),
+    (N'000000000100002', '2026-01-06', N'I', N'000000000500002', N'C002', N'MN', N'60', 2.00, 1002, 2026, 1),
+    (N'000000000100003', '2026-01-07', N'I', N'000000000500003', N'C001', N'SP', N'30', 0, 1003, 2026, 1),
+    (N'000000000100004', '2026-01-08', N'I', N'000000000500004', N'C002', N'SP', N'00', 0, 1004, 2026, 1);
+
+INSERT INTO [dbo].[ArTrnDetail] VALUES
+    (N'000000000100001', '2026-01-05', N'I', N'000000000500001', 1, N'C001', N'AMOX500', N'MN', N'PO-A-0101', N'ETH', 10, 125.00, N'B', 15.00, 0, 1001, 2026, 1),
+    (N'000000000100001', '2026-01-05', N'I', N'000000000500001', 2, N'C001', N'PARA500', N'MN', N'PO-A-0101', N'OTC', 20, 40.00, N'B', 4.80, 0, 1001, 2026, 1),
+    (N'000000000100002', '2026-01-06', N'I', N'000000000500002', 1, N'C002', N'CETI10', N'MN', N'PO-B-2201', N'OTC', 5, 38.00, N'A', 0, 2.00, 1002, 2026, 1),
+    (N'000000000100002', '2026-01-06', N'I', N'000000000500002', 2, N'C002', N'SVC-DELIV', N'MN', N'PO-B-2201', N'SVC', 1, 100.00, N'B', 12.00, 0, 1002, 2026, 1),
+    (N'000000000100003', '2026-01-07', N'I', N'000000000500003', 1, N'C001', N'AMOX500', N'SP', N'PO-A-0102', N'ETH', 4, 50.00, N'B', 6.00, 0, 1003, 2026, 1),
+    (N'000000000100004', '2026-01-08', N'I', N'000000000500004', 1, N'C002', N'PARA500', N'SP', N'PO-B-2202', N'OTC', 3, 6.00, N'B', 0.72, 0, 1004, 2026, 1);
