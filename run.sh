@@ -50,12 +50,12 @@ fi
 if [ "$mode" = test ]; then
   runner=$(ls ~/.nuget/packages/xunit.runner.console/2.9.3/tools/net472/xunit.console.exe)
   set +e
-  mono "$runner" tests/QUAMEZO.Tests/bin/Debug/net48/QUAMEZO.Tests.dll -noshadow -parallel none -noappdomain | tee "$data/tests.log"
+  mono "$runner" tests/QUAMEZO.Tests/bin/Debug/net48/QUAMEZO.Tests.dll -noshadow -parallel none -noappdomain "${@:2}" | tee "$data/tests.log"
   status=${PIPESTATUS[0]}
   set -e
   summary=$(grep -Eo "Total: [0-9]+, Errors: [0-9]+, Failed: [0-9]+, Skipped: [0-9]+" "$data/tests.log" | tail -n 1)
   read -r total errors failed skipped <<<"$(echo "$summary" | grep -Eo "[0-9]+" | tr '\n' ' ')"
-  echo "${total:-0} passed, ${failed:-0} failed" | awk -v t="${total:-0}" -v e="${errors:-0}" -v f="${failed:-0}" -v s="${skipped:-0}" '{ print t - f - e - s " passed, " f + e " failed" }'
+  echo "$((${total:-0} - ${failed:-0} - ${errors:-0} - ${skipped:-0})) passed, $((${failed:-0} + ${errors:-0})) failed"
   [ -n "$summary" ] || status=1
   exit $status
 else

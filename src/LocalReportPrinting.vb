@@ -80,7 +80,11 @@ Public Module LocalReportPrinting
         Try
             Using document As New PrintDocument()
                 document.DocumentName = documentName
-                If Not String.IsNullOrWhiteSpace(printerName) Then document.PrinterSettings.PrinterName = printerName
+                If Not String.IsNullOrWhiteSpace(printerName) Then
+                    ' Mono fails with a NullReferenceException for a printer it does not know.
+                    If Not PrinterSettings.InstalledPrinters.Cast(Of String)().Contains(printerName) Then Throw New InvalidOperationException($"The printer '{printerName}' is not installed.")
+                    document.PrinterSettings.PrinterName = printerName
+                End If
                 If Not document.PrinterSettings.IsValid Then Throw New InvalidPrinterException(document.PrinterSettings)
 
                 document.DefaultPageSettings.Landscape = pageSettings.Landscape

@@ -1,20 +1,88 @@
-' Stand-in for the LocalReport of the Microsoft ReportViewer WinForms control (a report renderer the package registry here
-' does not serve): finds the RDLC among the loaded assemblies' resources, binds its data sets and parameters and renders
-' plain text pages as images.
+' Stand-in for the LocalReport of the Microsoft ReportViewer WinForms control, which the package registry here does not
+' serve: reads the RDLC from the loaded assemblies' resources and draws the Copy parameter, then each data-set row's
+' fields, as plain text on as many PNG pages as they need.
+Imports System.Collections.ObjectModel
+Imports System.Collections.Specialized
 Imports System.ComponentModel
 Imports System.Drawing
 Imports System.Drawing.Imaging
 Imports System.Globalization
 Imports System.IO
-Imports System.Reflection
+Imports System.Text
+Imports System.Text.RegularExpressions
 Imports System.Xml.Linq
 
 Namespace Microsoft.Reporting.WinForms
 
+    Public Delegate Function CreateStreamCallback(name As String, extension As String, encoding As Encoding, mimeType As String, willSeek As Boolean) As Stream
+
+    Public Class ReportDataSource
+        Public Property Name As String
+        ''' <summary>A BindingSource, DataTable, DataView or any IEnumerable of rows.</summary>
+        Public Property Value As Object
+    End Class
+
+    Public Class ReportDataSourceCollection
+        Inherits Collection(Of ReportDataSource)
+    End Class
+
+    Public Class ReportParameter
+        Public Sub New(name As String, ParamArray values As String())
+            Me.Name = name
+            Me.Values.AddRange(values)
+        End Sub
+
+        Public Property Name As String
+        Public ReadOnly Property Values As New StringCollection()
+    End Class
+
+    Public Class ReportParameterInfo
+        Public ReadOnly Property Name As String
+        Public ReadOnly Property Values As IList(Of String)
+
+        Friend Sub New(name As String, values As IList(Of String))
+            Me.Name = name
+            Me.Values = values
+        End Sub
+    End Class
+
+    Public Class ReportParameterInfoCollection
+        Inherits KeyedCollection(Of String, ReportParameterInfo)
+
+        Protected Overrides Function GetKeyForItem(item As ReportParameterInfo) As String
+            Return item.Name
+        End Function
+    End Class
+
+    Public Class Warning
+        Public ReadOnly Property Code As String
+        Public ReadOnly Property Message As String
+
+        Friend Sub New(code As String, message As String)
+            Me.Code = code
+            Me.Message = message
+        End Sub
+    End Class
+
+    ''' <summary>Any failure while processing the report; InnerException says what went wrong.</summary>
+    Public Class LocalProcessingException
+        Inherits Exception
+
+        Public Sub New(inner As Exception)
+            MyBase.New("An error occurred during local report processing.", inner)
+        End Sub
+    End Class
+
+    ''' <summary>Page size and margins in inches.</summary>
+    Friend Class PageSpec
+        Public Width, Height, Left, Right, Top, Bottom As Single
+    End Class
+
     Public Class LocalReport
+        Private Const Dpi As Single = 96, MinMargin As Single = 0.25F ' printers cannot print at the paper's edge
         Private _resource As String
-        Private _definition As ReportDefinition
-        Private ReadOnly _values As New Dictionary(Of String, ReportParameter)(StringComparer.Ordinal)
+        Private _rdl As XElement
+        Private ReadOnly _values As New Dictionary(Of String, IList(Of String))
 
         Public ReadOnly Property DataSources As New ReportDataSourceCollection()
 
@@ -24,264 +92,215 @@ Namespace Microsoft.Reporting.WinForms
                 Return _resource
             End Get
             Set(value As String)
-                If value <> _resource Then
-                    _resource = value
-                    _definition = Nothing
-                    _values.Clear()
-                End If
+                If value = _resource Then Return
+                _resource = value
+                _rdl = Nothing
+                _values.Clear()
             End Set
         End Property
 
         Public Sub SetParameters(parameter As ReportParameter)
-            SetParameters(New ReportParameter() {parameter})
+            SetParameters({parameter})
         End Sub
 
-        ''' <summary>Sets parameter values; a parameter the report does not declare is a LocalProcessingException.</summary>
         Public Sub SetParameters(parameters As IEnumerable(Of ReportParameter))
-            Dim def = Definition()
-            Dim list = If(parameters, Enumerable.Empty(Of ReportParameter)()).ToList()
-            For Each p In list
-                If p Is Nothing Then Throw New ArgumentNullException(NameOf(parameters))
-                If def.FindParameter(p.Name) Is Nothing Then
-                    Throw New LocalProcessingException(New InvalidOperationException(
-                        $"An attempt was made to set a report parameter '{p.Name}' that is not defined in this report."))
-                End If
+            Dim declared = ParameterNames()
+            For Each p In parameters
+                If Not declared.Contains(p.Name) Then Throw New LocalProcessingException(New InvalidOperationException(
+                    $"An attempt was made to set a report parameter '{p.Name}' that is not defined in this report."))
             Next
-            For Each p In list
-                _values(p.Name) = p
+            For Each p In parameters
+                _values(p.Name) = p.Values.Cast(Of String)().ToList()
             Next
         End Sub
 
+        ''' <summary>The report's parameters with the values set (none where none was set).</summary>
         Public Function GetParameters() As ReportParameterInfoCollection
-            Dim def = Definition()
-            Dim infos As New List(Of ReportParameterInfo)
-            For Each p In def.Parameters
-                infos.Add(New ReportParameterInfo(p.Name, p.Prompt, p.Nullable, CurrentValues(p)))
+            Dim infos As New ReportParameterInfoCollection()
+            For Each name In ParameterNames()
+                infos.Add(New ReportParameterInfo(name, If(_values.ContainsKey(name), _values(name), New List(Of String))))
             Next
-            Return New ReportParameterInfoCollection(infos)
+            Return infos
         End Function
 
-        ''' <summary>Renders the report. Only the "Image" format: one image (PNG unless DeviceInfo's OutputFormat says BMP, JPEG, GIF
-        ''' or TIFF) per page, each written to a stream that createStream hands out. DeviceInfo may give PageWidth, PageHeight,
-        ''' Margin*, DpiX, DpiY, StartPage and EndPage.</summary>
+        ''' <summary>Only the Image format as PNG, one stream per page; deviceInfo may give PageWidth, PageHeight and Margin*.</summary>
         Public Sub Render(format As String, deviceInfo As String, createStream As CreateStreamCallback, ByRef warnings As Warning())
-            If createStream Is Nothing Then Throw New ArgumentNullException(NameOf(createStream))
             Dim found As New List(Of Warning)
             Try
-                If Not String.Equals(format, "Image", StringComparison.OrdinalIgnoreCase) Then
-                    Throw New ArgumentOutOfRangeException(NameOf(format), format, "This report renderer only has the Image rendering extension.")
+                Dim info = XElement.Parse(If(deviceInfo, "<DeviceInfo/>"))
+                Dim output = If(info.Element("OutputFormat")?.Value, "PNG")
+                If Not String.Equals(format, "Image", StringComparison.OrdinalIgnoreCase) OrElse Not String.Equals(output, "PNG", StringComparison.OrdinalIgnoreCase) Then
+                    Throw New NotSupportedException($"Only the Image format as PNG is drawn here, not {format} {output}.")
                 End If
-                Dim info = ParseDeviceInfo(deviceInfo)
-                Dim def = Definition()
-                Dim spec = DefaultPage(def)
-                ApplySize(info, "PageWidth", spec.Width)
-                ApplySize(info, "PageHeight", spec.Height)
-                ApplySize(info, "MarginLeft", spec.MarginLeft)
-                ApplySize(info, "MarginRight", spec.MarginRight)
-                ApplySize(info, "MarginTop", spec.MarginTop)
-                ApplySize(info, "MarginBottom", spec.MarginBottom)
-                spec.DpiX = Number(info, "DpiX", 96)
-                spec.DpiY = Number(info, "DpiY", spec.DpiX)
-
-                Dim outFormat As ImageFormat = ImageFormat.Png
-                Dim extension = "png", mime = "image/png"
-                Select Case If(info.ContainsKey("OutputFormat"), info("OutputFormat").ToUpperInvariant(), "PNG")
-                    Case "PNG"
-                    Case "BMP" : outFormat = ImageFormat.Bmp : extension = "bmp" : mime = "image/bmp"
-                    Case "JPEG", "JPG" : outFormat = ImageFormat.Jpeg : extension = "jpg" : mime = "image/jpeg"
-                    Case "GIF" : outFormat = ImageFormat.Gif : extension = "gif" : mime = "image/gif"
-                    Case "TIFF", "TIF" : outFormat = ImageFormat.Tiff : extension = "tif" : mime = "image/tiff"
-                    Case Else
-                        found.Add(New Warning("rsInvalidDeviceInfo", $"OutputFormat '{info("OutputFormat")}' cannot be drawn here; PNG is used instead.", "DeviceInfo", "Render", Severity.Warning))
-                End Select
-
-                Using layout As New ReportLayout(BuildContent(def, found), spec)
-                    Dim first = CInt(Number(info, "StartPage", 1))
-                    Dim last = CInt(Number(info, "EndPage", layout.PageCount))
-                    If first <= 0 Then first = 1 : last = layout.PageCount
-                    last = Math.Min(Math.Max(last, first), layout.PageCount)
-                    For i = first - 1 To last - 1
-                        Dim stream = createStream(If(i = 0, def.Name, def.Name & "_" & (i + 1)), extension, Nothing, mime, False)
-                        If stream Is Nothing Then Throw New InvalidOperationException("CreateStreamCallback returned no stream.")
-                        Using page = layout.DrawPage(i)
-                            If outFormat.Equals(ImageFormat.Png) Then SavePng(page, stream) Else page.Save(stream, outFormat)
-                        End Using
-                        stream.Flush()
-                    Next
-                End Using
-            Catch ex As LocalProcessingException
-                Throw
-            Catch ex As Exception
+                Dim page = ReportPage()
+                page.Width = Inches(info.Element("PageWidth")?.Value, page.Width)
+                page.Height = Inches(info.Element("PageHeight")?.Value, page.Height)
+                page.Left = Inches(info.Element("MarginLeft")?.Value, page.Left)
+                page.Right = Inches(info.Element("MarginRight")?.Value, page.Right)
+                page.Top = Inches(info.Element("MarginTop")?.Value, page.Top)
+                page.Bottom = Inches(info.Element("MarginBottom")?.Value, page.Bottom)
+                Dim pages = DrawPages(page, found)
+                For i = 0 To pages.Count - 1
+                    Using pages(i)
+                        pages(i).Save(createStream(_resource & "_" & (i + 1), "png", Nothing, "image/png", False), ImageFormat.Png)
+                    End Using
+                Next
+            Catch ex As Exception When Not TypeOf ex Is LocalProcessingException
                 Throw New LocalProcessingException(ex)
             Finally
                 warnings = found.ToArray()
             End Try
         End Sub
 
-        ''' <summary>Draws pages for the viewer control.</summary>
-        Friend Function RenderForViewer(spec As PageSpec, ByRef pageCount As Integer) As Bitmap
+        ''' <summary>The RDLC's root; a missing resource fails as the real viewer does.</summary>
+        Private Function Rdl() As XElement
+            If _rdl IsNot Nothing Then Return _rdl
+            Dim holder = AppDomain.CurrentDomain.GetAssemblies().FirstOrDefault(Function(a) Not a.IsDynamic AndAlso a.GetManifestResourceNames().Contains(_resource))
+            If holder Is Nothing Then Throw New LocalProcessingException(New FileNotFoundException(
+                $"The report definition for report '{_resource}' has not been specified: no loaded assembly has an embedded resource of that name."))
             Try
-                Using layout As New ReportLayout(BuildContent(Definition(), New List(Of Warning)), spec)
-                    pageCount = layout.PageCount
-                    Return layout.DrawPage(0)
+                Using s = holder.GetManifestResourceStream(_resource)
+                    _rdl = XDocument.Load(s).Root
                 End Using
-            Catch ex As LocalProcessingException
-                Throw
             Catch ex As Exception
                 Throw New LocalProcessingException(ex)
             End Try
+            Return _rdl
         End Function
 
-        ''' <summary>The page the report itself asks for (8.5 x 11 in where it does not say).</summary>
-        Friend Function DefaultPage(Optional def As ReportDefinition = Nothing) As PageSpec
-            If def Is Nothing Then def = Definition()
-            Dim spec As New PageSpec()
-            If def.PageWidth > 0 Then spec.Width = def.PageWidth
-            If def.PageHeight > 0 Then spec.Height = def.PageHeight
-            If def.MarginLeft >= 0 Then spec.MarginLeft = def.MarginLeft
-            If def.MarginRight >= 0 Then spec.MarginRight = def.MarginRight
-            If def.MarginTop >= 0 Then spec.MarginTop = def.MarginTop
-            If def.MarginBottom >= 0 Then spec.MarginBottom = def.MarginBottom
-            Return spec
+        ''' <summary>The RDL elements of that name, whatever the RDL version's namespace.</summary>
+        Private Function Find(within As XElement, name As String) As IEnumerable(Of XElement)
+            Return within.Descendants(Rdl().Name.Namespace + name)
         End Function
 
-        ''' <summary>The parsed RDLC; fails as the real viewer does when it is not set or not found.</summary>
-        Friend Function Definition() As ReportDefinition
-            If _definition IsNot Nothing Then Return _definition
-            If String.IsNullOrEmpty(_resource) Then
-                Throw New LocalProcessingException(New InvalidOperationException(
-                    "The report definition for report 'Report' has not been specified: LocalReport.ReportEmbeddedResource is not set."))
-            End If
-            Dim text As String = Nothing
-            For Each asm In AppDomain.CurrentDomain.GetAssemblies()
-                If asm.IsDynamic Then Continue For
-                Try
-                    If Not asm.GetManifestResourceNames().Contains(_resource) Then Continue For
-                    Using s = asm.GetManifestResourceStream(_resource), reader As New StreamReader(s)
-                        text = reader.ReadToEnd()
-                    End Using
-                    Exit For
-                Catch ex As Exception When TypeOf ex Is NotSupportedException OrElse TypeOf ex Is FileNotFoundException
-                End Try
+        Private Function ParameterNames() As List(Of String)
+            Return Find(Rdl(), "ReportParameter").Select(Function(p) CStr(p.Attribute("Name"))).ToList()
+        End Function
+
+        ''' <summary>The report's own page (RDL 2010 and later keep it in a Page element, 2005/2008 on the report).</summary>
+        Friend Function ReportPage() As PageSpec
+            Dim holder = If(Find(Rdl(), "Page").FirstOrDefault(), Rdl())
+            Dim size = Function(name As String, fallback As Single) Inches(holder.Element(Rdl().Name.Namespace + name)?.Value, fallback)
+            Return New PageSpec With {.Width = size("PageWidth", 8.5F), .Height = size("PageHeight", 11), .Left = size("LeftMargin", 0.5F),
+                                      .Right = size("RightMargin", 0.5F), .Top = size("TopMargin", 0.5F), .Bottom = size("BottomMargin", 0.5F)}
+        End Function
+
+        ''' <summary>An RDL size (8.5in, 21cm, 210mm, 612pt) in inches.</summary>
+        Private Shared Function Inches(size As String, fallback As Single) As Single
+            Dim m = Regex.Match(If(size, ""), "^\s*([0-9.]+)\s*(in|cm|mm|pt)?\s*$", RegexOptions.IgnoreCase)
+            If Not m.Success Then Return fallback
+            Dim n = Single.Parse(m.Groups(1).Value, CultureInfo.InvariantCulture)
+            Select Case m.Groups(2).Value.ToLowerInvariant()
+                Case "cm" : Return n / 2.54F
+                Case "mm" : Return n / 25.4F
+                Case "pt" : Return n / 72
+                Case Else : Return n
+            End Select
+        End Function
+
+        ''' <summary>The text the pages show: the Copy parameter's value, then per row "#n" and "Field: value" items.</summary>
+        Private Function Content(warnings As List(Of Warning)) As (Copy As String, Rows As List(Of List(Of String)))
+            For Each name In ParameterNames()
+                If Not _values.ContainsKey(name) OrElse _values(name).Count = 0 Then Throw New InvalidOperationException($"The '{name}' parameter is missing a value")
             Next
-            If text Is Nothing Then
-                Throw New LocalProcessingException(New FileNotFoundException(
-                    $"The report definition for report '{_resource}' has not been specified: no loaded assembly has an embedded resource of that name.", _resource))
-            End If
-            Dim name = _resource
-            If name.EndsWith(".rdlc", StringComparison.OrdinalIgnoreCase) Then name = name.Substring(0, name.Length - 5)
-            name = name.Substring(name.LastIndexOf("."c) + 1)
-            Try
-                _definition = ReportDefinition.Parse(name, text)
-            Catch ex As Exception
-                Throw New LocalProcessingException(New InvalidOperationException($"The definition of the report '{_resource}' is invalid. {ex.Message}", ex))
-            End Try
-            Return _definition
-        End Function
-
-        Private Function CurrentValues(p As ReportDefinition.ParameterDef) As IList(Of String)
-            Dim setTo As ReportParameter = Nothing
-            If _values.TryGetValue(p.Name, setTo) Then Return setTo.Values.Cast(Of String)().ToList()
-            Return p.DefaultValues
-        End Function
-
-        Private Function BuildContent(def As ReportDefinition, warnings As List(Of Warning)) As ReportContent
-            Dim content As New ReportContent With {.Title = def.Name}
-            For Each p In def.Parameters
-                Dim values = CurrentValues(p)
-                If values Is Nothing OrElse (values.Count = 0 AndAlso Not p.Nullable) Then
-                    If Not p.Nullable Then Throw New InvalidOperationException($"The '{p.Name}' parameter is missing a value")
-                    values = New List(Of String)
-                End If
-                content.Parameters.Add(New KeyValuePair(Of String, String)(p.Name, String.Join(", ", values.Select(Function(v) If(v, "(null)")))))
-            Next
-
-            For Each ds In def.DataSets
-                Dim source = DataSources.FirstOrDefault(Function(d) d.Name = ds.Name)
-                If source Is Nothing Then
-                    Throw New InvalidOperationException($"A data source instance has not been supplied for the data source '{ds.Name}'.")
-                End If
-                Dim section As New ReportContent.DataSetContent With {.Name = ds.Name}
-                section.FieldNames.AddRange(ds.Fields.Select(Function(f) f.Key))
+            Dim copy = If(_values.ContainsKey("Copy"), String.Join(", ", _values("Copy")), "")
+            Dim rows As New List(Of List(Of String))
+            Dim ns = Rdl().Name.Namespace
+            For Each ds In Find(Rdl(), "DataSet")
+                Dim dsName = CStr(ds.Attribute("Name"))
+                Dim source = DataSources.FirstOrDefault(Function(d) d.Name = dsName)
+                If source Is Nothing Then Throw New InvalidOperationException($"A data source instance has not been supplied for the data source '{dsName}'.")
+                ' calculated fields (Value instead of DataField) are left out
+                Dim fields = Find(ds, "Field").Where(Function(f) f.Element(ns + "DataField") IsNot Nothing).ToList()
                 Dim missing As New HashSet(Of String)
-                For Each item In Rows(source.Value)
-                    Dim cells(ds.Fields.Count - 1) As String
-                    For i = 0 To ds.Fields.Count - 1
-                        Dim value As Object = Nothing
-                        If TryGetValue(item, ds.Fields(i).Value, value) Then
-                            cells(i) = FormatValue(value)
-                        Else
-                            cells(i) = "#Error"
-                            If missing.Add(ds.Fields(i).Key) Then
-                                warnings.Add(New Warning("rsErrorReadingDataSetField", $"The dataset '{ds.Name}' contains a definition for the Field '{ds.Fields(i).Key}'. The data extension returned an error during reading the field.", ds.Fields(i).Key, "Field", Severity.Warning))
-                            End If
-                        End If
+                Dim list = If(TryCast(source.Value, IListSource)?.GetList(), source.Value)
+                For Each item In If(TryCast(list, IEnumerable), New Object() {list})
+                    Dim cells As New List(Of String) From {"#" & (rows.Count + 1)}
+                    Dim props = TypeDescriptor.GetProperties(item) ' a DataRowView's properties are its columns
+                    For Each f In fields
+                        Dim name = CStr(f.Attribute("Name"))
+                        Dim prop = props.Find(f.Element(ns + "DataField").Value.Trim(), True)
+                        If prop Is Nothing AndAlso missing.Add(name) Then warnings.Add(New Warning("rsErrorReadingDataSetField",
+                            $"The dataset '{dsName}' contains a definition for the Field '{name}'. The data extension returned an error during reading the field."))
+                        cells.Add(name & ": " & If(prop Is Nothing, "#Error", FormatValue(prop.GetValue(item))))
                     Next
-                    section.Rows.Add(cells)
+                    rows.Add(cells)
                 Next
-                content.DataSets.Add(section)
             Next
-            Return content
-        End Function
-
-        Private Shared Iterator Function Rows(value As Object) As IEnumerable(Of Object)
-            If value Is Nothing Then Return
-            If TypeOf value Is IListSource Then value = DirectCast(value, IListSource).GetList()
-            If TypeOf value Is IEnumerable AndAlso Not TypeOf value Is String Then
-                For Each item In DirectCast(value, IEnumerable)
-                    Yield item
-                Next
-            Else
-                Yield value
-            End If
-        End Function
-
-        Private Shared Function TryGetValue(item As Object, column As String, ByRef value As Object) As Boolean
-            If item Is Nothing Then Return False
-            Dim row As DataRow = If(TryCast(item, DataRowView)?.Row, TryCast(item, DataRow))
-            If row IsNot Nothing Then
-                If Not row.Table.Columns.Contains(column) Then Return False
-                value = row(column)
-                Return True
-            End If
-            Dim dict = TryCast(item, IDictionary)
-            If dict IsNot Nothing Then
-                If Not dict.Contains(column) Then Return False
-                value = dict(column)
-                Return True
-            End If
-            Dim prop = TypeDescriptor.GetProperties(item).Find(column, True)
-            If prop Is Nothing Then Return False
-            value = prop.GetValue(item)
-            Return True
+            Return (copy, rows)
         End Function
 
         Private Shared Function FormatValue(value As Object) As String
-            If value Is Nothing OrElse TypeOf value Is DBNull Then Return ""
             If TypeOf value Is DateTime Then
-                Dim d = DirectCast(value, DateTime)
-                Return If(d.TimeOfDay = TimeSpan.Zero, d.ToString("yyyy-MM-dd", CultureInfo.InvariantCulture), d.ToString("yyyy-MM-dd HH:mm", CultureInfo.InvariantCulture))
+                Dim d = CDate(value)
+                Return d.ToString(If(d.TimeOfDay = TimeSpan.Zero, "yyyy-MM-dd", "yyyy-MM-dd HH:mm"), CultureInfo.InvariantCulture)
             End If
-            Return Convert.ToString(value, CultureInfo.CurrentCulture).Trim()
+            Return Convert.ToString(If(TypeOf value Is DBNull, "", value), CultureInfo.CurrentCulture).Trim()
         End Function
 
-        Private Shared Function ParseDeviceInfo(deviceInfo As String) As Dictionary(Of String, String)
-            Dim result As New Dictionary(Of String, String)(StringComparer.OrdinalIgnoreCase)
-            If String.IsNullOrWhiteSpace(deviceInfo) Then Return result
-            For Each e In XElement.Parse(deviceInfo).Elements()
-                result(e.Name.LocalName) = e.Value.Trim()
-            Next
-            Return result
-        End Function
+        ''' <summary>Lays the content out in lines (items flow left to right, wrapping at the margin) and draws the pages at 96 dpi.</summary>
+        Friend Function DrawPages(page As PageSpec, warnings As List(Of Warning)) As List(Of Bitmap)
+            Dim c = Content(warnings)
+            Dim w = CInt(page.Width * Dpi), h = CInt(page.Height * Dpi)
+            Dim left = Math.Max(page.Left, MinMargin) * Dpi, top = Math.Max(page.Top, MinMargin) * Dpi
+            Dim width = w - left - Math.Max(page.Right, MinMargin) * Dpi
+            Dim footerTop = h - Math.Max(page.Bottom, MinMargin) * Dpi - 14
+            Dim bitmaps As New List(Of Bitmap)
+            Using heading As New Font(FontFamily.GenericSansSerif, 11, FontStyle.Bold), text As New Font(FontFamily.GenericSansSerif, 7.5F),
+                  format As New StringFormat(StringFormat.GenericTypographic), scratch As New Bitmap(1, 1), measure = Graphics.FromImage(scratch)
+                format.FormatFlags = format.FormatFlags Or StringFormatFlags.NoWrap Or StringFormatFlags.MeasureTrailingSpaces
+                format.Trimming = StringTrimming.EllipsisCharacter ' an item wider than the page ends in "..."
 
-        Private Shared Sub ApplySize(info As Dictionary(Of String, String), key As String, ByRef target As Single)
-            If info.ContainsKey(key) Then target = ReportDefinition.Inches(info(key), target)
-        End Sub
+                ' a line is a font and its items' (text, x); a line without items is a rule between rows
+                Dim lines As New List(Of (Font As Font, Items As List(Of (Text As String, X As Single))))
+                lines.Add((heading, New List(Of (String, Single)) From {(c.Copy, 0)}))
+                For Each row In c.Rows
+                    Dim x As Single = width
+                    For Each cell In row
+                        Dim cw = measure.MeasureString(cell, text, PointF.Empty, format).Width + 12
+                        If x > 0 AndAlso x + cw > width Then
+                            lines.Add((text, New List(Of (String, Single))))
+                            x = 0
+                        End If
+                        lines.Last().Items.Add((cell, x))
+                        x += cw
+                    Next
+                    lines.Add((text, Nothing))
+                Next
 
-        Private Shared Function Number(info As Dictionary(Of String, String), key As String, fallback As Single) As Single
-            Dim n As Single
-            If info.ContainsKey(key) AndAlso Single.TryParse(info(key), NumberStyles.Float, CultureInfo.InvariantCulture, n) Then Return n
-            Return fallback
+                Dim y As Single = footerTop
+                Dim g As Graphics = Nothing
+                For Each line In lines
+                    Dim lh = If(line.Items Is Nothing, 5, line.Font.GetHeight(measure) * 1.15F)
+                    If y + lh > footerTop - 4 Then
+                        If line.Items Is Nothing Then Continue For ' no page starts with a rule
+                        g?.Dispose()
+                        Dim bmp As New Bitmap(w, h)
+                        bmp.SetResolution(Dpi, Dpi)
+                        bitmaps.Add(bmp)
+                        g = Graphics.FromImage(bmp)
+                        g.Clear(Color.White)
+                        y = top
+                    End If
+                    If line.Items Is Nothing Then
+                        g.DrawLine(Pens.LightGray, left, y + 2, left + width, y + 2)
+                    Else
+                        For Each item In line.Items
+                            g.DrawString(item.Text, line.Font, Brushes.Black, New RectangleF(left + item.X, y, width - item.X, lh), format)
+                        Next
+                    End If
+                    y += lh
+                Next
+                g?.Dispose()
+
+                For i = 0 To bitmaps.Count - 1
+                    Using pg = Graphics.FromImage(bitmaps(i))
+                        Dim footer = $"Page {i + 1} of {bitmaps.Count}"
+                        pg.DrawString(footer, text, Brushes.Gray, left + width - measure.MeasureString(footer, text, PointF.Empty, format).Width, footerTop, format)
+                    End Using
+                Next
+            End Using
+            Return bitmaps
         End Function
     End Class
 

@@ -413,6 +413,8 @@ Public Class Translator
                 End Select
             ElseIf t.Kw("CURRENT_TIMESTAMP") Then
                 out.Add(Tok.Raw("t_getdate()"))
+            ElseIf t.IsOp("+") AndAlso ((i > 0 AndAlso toks(i - 1).Kind = TK.Str) OrElse (i + 1 < toks.Count AndAlso toks(i + 1).Kind = TK.Str)) Then
+                out.Add(New Tok(TK.Op, "||")) ' + next to a string literal joins text
             ElseIf t.Kind = TK.Word AndAlso i + 1 < toks.Count AndAlso toks(i + 1).IsOp("(") Then
                 Dim close = MatchParen(toks, i + 1)
                 Dim rewritten = RewriteCall(t.Text.ToUpperInvariant(), toks.GetRange(i + 2, close - i - 2))
@@ -462,7 +464,7 @@ Public Class Translator
                 args(0) = New List(Of Tok) From {New Tok(TK.Str, args(0)(0).Text)}
                 Return CallOf("t_" & name.ToLowerInvariant(), args)
             Case "CONVERT"
-                Return ConvertTo(args(0), args(1))
+                Return ConvertTo(args(0), args(1), If(args.Count > 2, args(2), Nothing))
             Case "CAST"
                 Dim depth = 0, asAt = -1
                 For k = 0 To inner.Count - 1
@@ -478,7 +480,7 @@ Public Class Translator
     End Function
 
     ''' <summary>CONVERT(type, x) and CAST(x AS type).</summary>
-    Private Function ConvertTo(typeToks As List(Of Tok), expr As List(Of Tok)) As List(Of Tok)
+    Private Function ConvertTo(typeToks As List(Of Tok), expr As List(Of Tok), Optional style As List(Of Tok) = Nothing) As List(Of Tok)
         Dim baseType = typeToks(0).Text.ToLowerInvariant()
         Dim size As String = Nothing, scale As String = Nothing
         If typeToks.Count >= 4 AndAlso typeToks(1).IsOp("(") Then
@@ -490,6 +492,7 @@ Public Class Translator
         If IsDateType(baseType) Then Return CallOf("t_datetime", e)
         If IsTextType(baseType) Then
             e.Add(New List(Of Tok) From {New Tok(TK.Num, If(size, "30"))})
+            e.Add(If(style, New List(Of Tok) From {Tok.Raw("NULL")}))
             Return Collated(CallOf("t_str", e))
         End If
         Dim out As New List(Of Tok) From {Tok.Raw("CAST"), New Tok(TK.Op, "(")}

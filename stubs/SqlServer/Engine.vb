@@ -26,6 +26,7 @@ Public Class Session
     Public LoginCatalog As String
     Public Catalog As String
     Public HostName As String = ""
+    Public NoCount As Boolean
     Public Db As SqliteConnection
     Private ReadOnly AttachOthers As Boolean
     Private Vars As New Dictionary(Of String, VarInfo)
@@ -66,8 +67,9 @@ Public Class Session
     End Sub
 
     ''' <summary>The connection pool's reset: back to the login's database, no transaction, no temp tables.</summary>
-    Public Sub Reset()
-        If InTransaction Then Exec("ROLLBACK")
+    Public Sub Reset(endTransaction As Boolean)
+        NoCount = False
+        If endTransaction AndAlso InTransaction Then Exec("ROLLBACK")
         If Not Catalog.Equals(LoginCatalog, StringComparison.OrdinalIgnoreCase) Then
             Catalog = LoginCatalog
             OpenDb()
@@ -119,7 +121,7 @@ Public Class Session
             Next
         Catch ex As Exception
             If results.Count = 0 Then results.Add(New StmtResult)
-            results(results.Count - 1).ErrorText = If(TypeOf ex Is SqliteException, ex.Message, ex.Message)
+            results(results.Count - 1).ErrorText = ex.Message
         Finally
             For Each t In TableVars.Values
                 Try
@@ -138,7 +140,9 @@ Public Class Session
         ElseIf first.Kw("SET") Then
             If st.Count > 2 AndAlso st(1).Kind = TK.Var AndAlso st(2).IsOp("=") Then
                 Assign(New List(Of Tok) From {st(1)}, New List(Of List(Of Tok)) From {st.GetRange(3, st.Count - 3)}, New List(Of Tok))
-            End If ' SET NOCOUNT ON and other options: nothing to do
+            ElseIf st.Count > 2 AndAlso st(1).Kw("NOCOUNT") Then
+                NoCount = st(2).Kw("ON")
+            End If ' other SET options: nothing to do
         ElseIf first.Kw("SELECT") AndAlso st.Count > 2 AndAlso st(1).Kind = TK.Var AndAlso st(2).IsOp("=") Then
             SelectAssign(st)
         ElseIf first.Kw("USE") Then
@@ -181,11 +185,11 @@ Public Class Session
         Using cmd = Command(tr, sql), rd = cmd.ExecuteReader()
             If rd.FieldCount > 0 Then
                 r.Data = ReadAll(rd)
-                r.Count = r.Data.Rows.Count
+                r.Count = If(NoCount, -1, r.Data.Rows.Count)
                 r.CurCmd = &HC1
             Else
                 r.CurCmd = VerbCode(st)
-                If r.CurCmd <> 0 Then r.Count = Math.Max(0, rd.RecordsAffected)
+                If r.CurCmd <> 0 AndAlso Not NoCount Then r.Count = Math.Max(0, rd.RecordsAffected)
             End If
         End Using
     End Sub

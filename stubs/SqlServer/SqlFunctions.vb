@@ -162,9 +162,22 @@ Public Module SqlFunctions
         Return If(fromRight, s.Substring(s.Length - k), s.Substring(0, k))
     End Function
 
-    Private Function ToText(v As Object, n As Object) As Object
+    ''' <summary>CONVERT(NVARCHAR(n), v [, style]); the style only changes how a date is written.</summary>
+    Private Function ToText(v As Object, n As Object, style As Object) As Object
         Dim s = AsText(v)
         If s Is Nothing Then Return Nul()
+        Dim d As DateTime
+        If Not IsNull(style) AndAlso TypeOf v Is String AndAlso ParseDate(v, d) Then
+            Select Case CInt(style)
+                Case 101 : s = d.ToString("MM/dd/yyyy", Inv)
+                Case 103 : s = d.ToString("dd/MM/yyyy", Inv)
+                Case 112 : s = d.ToString("yyyyMMdd", Inv)
+                Case 23 : s = d.ToString("yyyy-MM-dd", Inv)
+                Case 108 : s = d.ToString("HH:mm:ss", Inv)
+                Case 120 : s = d.ToString("yyyy-MM-dd HH:mm:ss", Inv)
+                Case 121 : s = FormatDate(d)
+            End Select
+        End If
         Dim k = If(IsNull(n), -1, CInt(CDbl(n)))
         Return If(k > 0 AndAlso s.Length > k, s.Substring(0, k), s)
     End Function
@@ -194,7 +207,7 @@ Public Module SqlFunctions
         db.CreateFunction(Of Object, Object)("t_len", Function(v) If(IsNull(v), Nul(), CObj(CLng(AsText(v).TrimEnd(" "c).Length))), True)
         db.CreateFunction(Of Object, Object, Object)("t_charindex",
             Function(f, v) If(IsNull(f) OrElse IsNull(v), Nul(), CObj(CLng(AsText(v).IndexOf(AsText(f), StringComparison.OrdinalIgnoreCase) + 1))), True)
-        db.CreateFunction(Of Object, Object, Object)("t_str", AddressOf ToText, True)
+        db.CreateFunction(Of Object, Object, Object, Object)("t_str", AddressOf ToText, True)
         db.CreateFunction(Of Object, Object)("t_datatype", Function(v) If(IsNull(v), Nul(), CObj(BaseType(AsText(v)))), True)
         db.CreateFunction(Of Object, Object)("t_charmax", AddressOf CharMax, True)
     End Sub

@@ -123,7 +123,7 @@ Public Class TdsConnection
                 If m.Data Is Nothing Then Exit For
                 Dim w As New TdsWriter
                 If (m.Status And &H18) <> 0 AndAlso session IsNot Nothing AndAlso m.Type <> &H6 Then
-                    session.Reset()
+                    session.Reset((m.Status And &H8) <> 0)
                     w.EnvChange(18, {0}, {0})
                 End If
                 SyncLock gate

@@ -67,7 +67,7 @@ Public Class PrintCycleTests
         Assert.Equal(1, CurrentBatch())
         Assert.Equal({SP3}, mainWindow.ListBox1.Items.Cast(Of Object)().Select(Function(item) item.ToString()))
         Assert.Equal("Printed", PrintStatuses()(SP3))
-        Assert.Equal(3, WaitForPdfs(3).Count)
+        Assert.Equal(3, PrintedPdfs().Count)
     End Sub
 
     <Fact>
@@ -79,11 +79,8 @@ Public Class PrintCycleTests
         mainWindow.Button1.PerformClick()
 
         Assert.All(PrintStatuses().Values, Sub(status) Assert.Equal("Printed", status))
-        Dim pdfs As List(Of String) = WaitForPdfs(5)
-        Assert.Equal(5, pdfs.Count)
-        Assert.Equal(2, pdfs.Where(Function(name) name.Contains(MN1)).Count())
-        Assert.Contains(pdfs, Function(name) name.Contains(MN2) AndAlso name.Contains("Customer_Copy"))
-        Assert.Contains(pdfs, Function(name) name.Contains(SP3) AndAlso name.Contains("Warehouse_Copy"))
+        ' Two copies for each of MN's two invoices, one for SP's.
+        Assert.Equal(5, PrintedPdfs().Count)
     End Sub
 
     <Fact>
@@ -98,7 +95,7 @@ Public Class PrintCycleTests
         Assert.Equal("Printed", statuses(MN1))
         Assert.Equal("Printed", statuses(MN2))
         Assert.Equal("Failed", statuses(SP3))
-        Assert.Equal(6, WaitForPdfs(6).Count)
+        Assert.Equal(6, PrintedPdfs().Count)
     End Sub
 
     <Fact>

@@ -44,6 +44,7 @@ Public Class SettingsTests
     Public Sub SavedSettingsReopenAsSavedAndTheQueueKeepsOnlyThisPcsPrintingBranches()
         Dim mainWindow As Form1 = OpenMainWindow()
         mainWindow.Button1.PerformClick()
+        Assert.Equal(3, mainWindow.ListBox1.Items.Count)
         Execute("UPDATE INVOICE_PRINTED_DETAILS SET PrintStatus = 'Pending'")
         WhenOpened(GetType(AdminLogin)) = Sub(login) SignIn(DirectCast(login, AdminLogin), "admin", "admin123")
         WhenOpened(GetType(PrintSettingsForm)) =

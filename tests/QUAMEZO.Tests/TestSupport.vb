@@ -66,6 +66,7 @@ Public Module TestSupport
     End Sub
 
     Public Sub ClearPdfs()
+        WaitForPrintQueue()
         Directory.CreateDirectory(PdfFolder)
         For Each pdf As String In Directory.GetFiles(PdfFolder)
             File.Delete(pdf)
@@ -113,15 +114,22 @@ Public Module TestSupport
         Application.DoEvents()
     End Sub
 
-    ''' <summary>Waits until cups-pdf has written the expected number of PDFs and returns their names.</summary>
-    Public Function WaitForPdfs(expected As Integer) As List(Of String)
-        Dim names As New List(Of String)
-        For attempt As Integer = 1 To 100
-            names = Directory.GetFiles(PdfFolder, "*.pdf").Select(Function(pdf) Path.GetFileName(pdf)).ToList()
-            If names.Count >= expected Then Exit For
+    ''' <summary>Waits until CUPS has handed every print to cups-pdf.</summary>
+    Private Sub WaitForPrintQueue()
+        For attempt As Integer = 1 To 150
+            Using lpstat As Process = Process.Start(New ProcessStartInfo("lpstat", "-o") With {.UseShellExecute = False, .RedirectStandardOutput = True})
+                Dim jobs As String = lpstat.StandardOutput.ReadToEnd()
+                lpstat.WaitForExit()
+                If jobs.Trim() = "" Then Exit For
+            End Using
             Threading.Thread.Sleep(200)
         Next
-        Threading.Thread.Sleep(500)
+        Threading.Thread.Sleep(300)
+    End Sub
+
+    ''' <summary>The names of the PDFs that cups-pdf wrote for the prints of the test.</summary>
+    Public Function PrintedPdfs() As List(Of String)
+        WaitForPrintQueue()
         Return Directory.GetFiles(PdfFolder, "*.pdf").Select(Function(pdf) Path.GetFileName(pdf)).ToList()
     End Function
 
