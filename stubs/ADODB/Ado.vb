@@ -1,5 +1,5 @@
-' Stand-in for the COM ADO library (ADODB) as Form1 uses it: there is no COM here, so connections, commands and
-' client-side recordsets run on System.Data.SqlClient. Enum values are ADO's own.
+' Stand-in for the COM ADO library (ADODB): there is no COM here, so Form1's connections, commands and client-side
+' recordsets run on System.Data.SqlClient. Enum values are ADO's own.
 Imports System.Data.Common
 Imports System.Data.SqlClient
 Imports System.Runtime.InteropServices
@@ -31,14 +31,14 @@ Namespace ADODB
     Public Class Connection
         Friend Sql As SqlConnection
 
-        ''' <summary>1 when open, 0 when closed (ADO's adStateOpen / adStateClosed).</summary>
+        ' adStateOpen (1) or adStateClosed (0)
         Public ReadOnly Property State As Integer
             Get
                 Return If(Sql Is Nothing, 0, 1)
             End Get
         End Property
 
-        ''' <summary>Opens an OLE DB connection string: Provider and the keywords SqlClient does not know are left out.</summary>
+        ' an OLE DB connection string without Provider and the keywords SqlClient does not know
         Public Sub Open(ConnectionString As String)
             If Sql IsNot Nothing Then Throw New COMException("Operation is not allowed when the object is open.", &H800A0E79)
             Dim source As New DbConnectionStringBuilder() With {.ConnectionString = ConnectionString}
@@ -47,7 +47,7 @@ Namespace ADODB
                 If String.Equals(key, "Provider", StringComparison.OrdinalIgnoreCase) Then Continue For
                 Try
                     target(key) = source(key)
-                Catch ex As ArgumentException ' an OLE DB-only keyword
+                Catch ex As ArgumentException
                 End Try
             Next
             Dim c As New SqlConnection(target.ConnectionString)
@@ -64,7 +64,6 @@ Namespace ADODB
     Public Class Parameter
         Public Property Name As String
         Public Property Type As DataTypeEnum
-        Public Property Direction As ParameterDirectionEnum
         Public Property Size As Integer
         Public Property Value As Object
     End Class
@@ -83,10 +82,10 @@ Namespace ADODB
         Public ReadOnly Property Parameters As New Parameters()
 
         Public Function CreateParameter(Optional Name As String = "", Optional Type As DataTypeEnum = DataTypeEnum.adVarWChar, Optional Direction As ParameterDirectionEnum = ParameterDirectionEnum.adParamInput, Optional Size As Integer = 0, Optional Value As Object = Nothing) As Parameter
-            Return New Parameter With {.Name = Name, .Type = Type, .Direction = Direction, .Size = Size, .Value = Value}
+            Return New Parameter With {.Name = Name, .Type = Type, .Size = Size, .Value = Value}
         End Function
 
-        ''' <summary>The SqlCommand: each ? outside '...', "..." and [...] becomes @p1, @p2 ..., bound to the parameters in order.</summary>
+        ' each ? outside '...', "..." and [...] becomes @p1, @p2 ..., bound to the parameters in order
         Friend Function ToSqlCommand() As SqlCommand
             Dim sql As New StringBuilder()
             Dim n As Integer = 0
@@ -124,7 +123,7 @@ Namespace ADODB
             _ordinal = ordinal
         End Sub
 
-        ''' <summary>The current record's value; DBNull.Value for NULL, as in ADO.</summary>
+        ' DBNull.Value for NULL, as in ADO
         Public ReadOnly Property Value As Object
             Get
                 Return _owner.Current()(_ordinal)
@@ -132,7 +131,7 @@ Namespace ADODB
         End Property
     End Class
 
-    ''' <summary>A client cursor: all rows of the first result set that has columns, held in memory.</summary>
+    ' a client cursor: the rows of the first result set that has columns, held in memory
     Public Class Recordset
         Private _names As List(Of String), Rows As List(Of Object()), Position As Integer
 
@@ -144,7 +143,7 @@ Namespace ADODB
             End Get
         End Property
 
-        ''' <summary>Source is SQL text run on ActiveConnection, or a Command run on its own connection.</summary>
+        ' Source: SQL text to run on ActiveConnection, or a Command with its own connection
         Public Sub Open(Source As Object, Optional ActiveConnection As Connection = Nothing, Optional CursorType As CursorTypeEnum = Nothing, Optional LockType As LockTypeEnum = Nothing)
             If Rows IsNot Nothing Then Throw New COMException("Operation is not allowed when the object is open.", &H800A0E79)
             Dim command = TryCast(Source, Command)
@@ -192,7 +191,6 @@ Namespace ADODB
             Return Rows(Position)
         End Function
 
-        ''' <summary>A field of the current record, by name (case-insensitive).</summary>
         Public ReadOnly Property Fields(Name As String) As Field
             Get
                 Dim i = _names.FindIndex(Function(n) String.Equals(n, Name, StringComparison.OrdinalIgnoreCase))

@@ -21,7 +21,7 @@ Namespace AutoUpdaterDotNET
         Public Shared Mandatory As Boolean
         Public Shared UpdateMode As Mode = Mode.Normal
 
-        ''' <summary>Returns unless the update is Forced and item/version is newer than the entry assembly's version.</summary>
+        ' returns unless the mode is Forced and item/version is newer than the entry assembly's version
         Public Shared Sub Start(appCast As String)
             Dim installer As String
             Try

@@ -1,6 +1,5 @@
 ' Stand-in for the LocalReport of the Microsoft ReportViewer WinForms control, which the package registry here does not
-' serve: reads the RDLC from the loaded assemblies' resources and draws the Copy parameter, then each data-set row's
-' fields, as plain text on as many PNG pages as they need.
+' serve: draws the RDLC's Copy parameter, then each data-set row's fields, as plain text on PNG pages.
 Imports System.Collections.ObjectModel
 Imports System.Collections.Specialized
 Imports System.ComponentModel
@@ -18,12 +17,8 @@ Namespace Microsoft.Reporting.WinForms
 
     Public Class ReportDataSource
         Public Property Name As String
-        ''' <summary>A BindingSource, DataTable, DataView or any IEnumerable of rows.</summary>
+        ' a BindingSource, DataTable, DataView or any IEnumerable of rows
         Public Property Value As Object
-    End Class
-
-    Public Class ReportDataSourceCollection
-        Inherits Collection(Of ReportDataSource)
     End Class
 
     Public Class ReportParameter
@@ -64,7 +59,6 @@ Namespace Microsoft.Reporting.WinForms
         End Sub
     End Class
 
-    ''' <summary>Any failure while processing the report; InnerException says what went wrong.</summary>
     Public Class LocalProcessingException
         Inherits Exception
 
@@ -73,8 +67,7 @@ Namespace Microsoft.Reporting.WinForms
         End Sub
     End Class
 
-    ''' <summary>Page size and margins in inches.</summary>
-    Friend Class PageSpec
+    Friend Class PageSpec ' inches
         Public Width, Height, Left, Right, Top, Bottom As Single
     End Class
 
@@ -84,9 +77,9 @@ Namespace Microsoft.Reporting.WinForms
         Private _rdl As XElement
         Private ReadOnly _values As New Dictionary(Of String, IList(Of String))
 
-        Public ReadOnly Property DataSources As New ReportDataSourceCollection()
+        Public ReadOnly Property DataSources As New Collection(Of ReportDataSource)()
 
-        ''' <summary>The manifest resource name of the RDLC, e.g. "QUAMEZO.InvPrinting.rdlc".</summary>
+        ' the RDLC's manifest resource name in one of the loaded assemblies, e.g. "QUAMEZO.InvPrinting.rdlc"
         Public Property ReportEmbeddedResource As String
             Get
                 Return _resource
@@ -114,7 +107,6 @@ Namespace Microsoft.Reporting.WinForms
             Next
         End Sub
 
-        ''' <summary>The report's parameters with the values set (none where none was set).</summary>
         Public Function GetParameters() As ReportParameterInfoCollection
             Dim infos As New ReportParameterInfoCollection()
             For Each name In ParameterNames()
@@ -123,7 +115,7 @@ Namespace Microsoft.Reporting.WinForms
             Return infos
         End Function
 
-        ''' <summary>Only the Image format as PNG, one stream per page; deviceInfo may give PageWidth, PageHeight and Margin*.</summary>
+        ' only Image as PNG, one stream per page; deviceInfo may give PageWidth, PageHeight and Margin*
         Public Sub Render(format As String, deviceInfo As String, createStream As CreateStreamCallback, ByRef warnings As Warning())
             Dim found As New List(Of Warning)
             Try
@@ -152,7 +144,6 @@ Namespace Microsoft.Reporting.WinForms
             End Try
         End Sub
 
-        ''' <summary>The RDLC's root; a missing resource fails as the real viewer does.</summary>
         Private Function Rdl() As XElement
             If _rdl IsNot Nothing Then Return _rdl
             Dim holder = AppDomain.CurrentDomain.GetAssemblies().FirstOrDefault(Function(a) Not a.IsDynamic AndAlso a.GetManifestResourceNames().Contains(_resource))
@@ -168,7 +159,7 @@ Namespace Microsoft.Reporting.WinForms
             Return _rdl
         End Function
 
-        ''' <summary>The RDL elements of that name, whatever the RDL version's namespace.</summary>
+        ' elements in the RDL namespace of the report, whatever its version
         Private Function Find(within As XElement, name As String) As IEnumerable(Of XElement)
             Return within.Descendants(Rdl().Name.Namespace + name)
         End Function
@@ -177,7 +168,7 @@ Namespace Microsoft.Reporting.WinForms
             Return Find(Rdl(), "ReportParameter").Select(Function(p) CStr(p.Attribute("Name"))).ToList()
         End Function
 
-        ''' <summary>The report's own page (RDL 2010 and later keep it in a Page element, 2005/2008 on the report).</summary>
+        ' RDL 2008 and later keep the page size in a Page element, 2005 on the report itself
         Friend Function ReportPage() As PageSpec
             Dim holder = If(Find(Rdl(), "Page").FirstOrDefault(), Rdl())
             Dim size = Function(name As String, fallback As Single) Inches(holder.Element(Rdl().Name.Namespace + name)?.Value, fallback)
@@ -185,7 +176,6 @@ Namespace Microsoft.Reporting.WinForms
                                       .Right = size("RightMargin", 0.5F), .Top = size("TopMargin", 0.5F), .Bottom = size("BottomMargin", 0.5F)}
         End Function
 
-        ''' <summary>An RDL size (8.5in, 21cm, 210mm, 612pt) in inches.</summary>
         Private Shared Function Inches(size As String, fallback As Single) As Single
             Dim m = Regex.Match(If(size, ""), "^\s*([0-9.]+)\s*(in|cm|mm|pt)?\s*$", RegexOptions.IgnoreCase)
             If Not m.Success Then Return fallback
@@ -198,7 +188,7 @@ Namespace Microsoft.Reporting.WinForms
             End Select
         End Function
 
-        ''' <summary>The text the pages show: the Copy parameter's value, then per row "#n" and "Field: value" items.</summary>
+        ' the Copy parameter's value, then per row "#n" and "Field: value" items
         Private Function Content(warnings As List(Of Warning)) As (Copy As String, Rows As List(Of List(Of String)))
             For Each name In ParameterNames()
                 If Not _values.ContainsKey(name) OrElse _values(name).Count = 0 Then Throw New InvalidOperationException($"The '{name}' parameter is missing a value")
@@ -238,7 +228,7 @@ Namespace Microsoft.Reporting.WinForms
             Return Convert.ToString(If(TypeOf value Is DBNull, "", value), CultureInfo.CurrentCulture).Trim()
         End Function
 
-        ''' <summary>Lays the content out in lines (items flow left to right, wrapping at the margin) and draws the pages at 96 dpi.</summary>
+        ' items flow left to right in lines, wrapping at the margin; lines flow down the pages
         Friend Function DrawPages(page As PageSpec, warnings As List(Of Warning)) As List(Of Bitmap)
             Dim c = Content(warnings)
             Dim w = CInt(page.Width * Dpi), h = CInt(page.Height * Dpi)

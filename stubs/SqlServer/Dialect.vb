@@ -548,10 +548,10 @@ Public Class Translator
             If el(0).Kw("CONSTRAINT", "PRIMARY", "UNIQUE", "FOREIGN", "CHECK", "INDEX") Then
                 defs.Add(Render(Funcs(ResolveNames(rest)))) : Continue For
             End If
-            Dim k = 1
-            Dim baseType = If(el.Count > 1, el(1).Text.ToLowerInvariant(), "")
+            If el.Count < 2 Then Throw New InvalidOperationException($"Column '{el(0).Text}' has no data type.")
+            Dim baseType = el(1).Text.ToLowerInvariant()
             Dim typeText = If(baseType = "sysname", "NVARCHAR(128)", el(1).Text.ToUpperInvariant())
-            k = 2
+            Dim k = 2
             If k < el.Count AndAlso el(k).IsOp("(") Then
                 Dim close = MatchParen(el, k)
                 typeText &= "(" & String.Join(",", el.GetRange(k + 1, close - k - 1).Where(Function(x) Not x.IsOp(",")).Select(Function(x) If(x.Kw("MAX"), "-1", x.Text))) & ")"

@@ -96,7 +96,7 @@ Public Class Session
     End Property
 
     Public Sub BeginTran()
-        If Not InTransaction Then Exec("BEGIN")
+        If Not InTransaction Then Exec("BEGIN IMMEDIATE")
     End Sub
 
     Public Sub EndTran(commit As Boolean)

@@ -79,10 +79,8 @@ Namespace System.Management
     Public NotInheritable Class ManagementDateTimeConverter
         ' DMTF yyyyMMddHHmmss.ffffff+UUU (UUU: minutes from UTC) as this machine's local time
         Public Shared Function ToDateTime(dmtfDate As String) As DateTime
-            Dim m = Regex.Match(If(dmtfDate, ""), "^(\d{14}\.\d{6})([+-]\d{3})$")
-            If Not m.Success Then Throw New ArgumentOutOfRangeException(NameOf(dmtfDate))
-            Dim clock = DateTime.ParseExact(m.Groups(1).Value, "yyyyMMddHHmmss.ffffff", CultureInfo.InvariantCulture)
-            Return New DateTimeOffset(clock, TimeSpan.FromMinutes(Integer.Parse(m.Groups(2).Value, CultureInfo.InvariantCulture))).LocalDateTime
+            Dim clock = DateTime.ParseExact(dmtfDate.Substring(0, 21), "yyyyMMddHHmmss.ffffff", CultureInfo.InvariantCulture)
+            Return New DateTimeOffset(clock, TimeSpan.FromMinutes(Integer.Parse(dmtfDate.Substring(21), CultureInfo.InvariantCulture))).LocalDateTime
         End Function
     End Class
 

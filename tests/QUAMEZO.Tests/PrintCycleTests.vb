@@ -5,18 +5,10 @@
 ''' branch MN, 100003 of SP, and 100004 of SP with a line that has no serial.
 ''' </summary>
 Public Class PrintCycleTests
-    Implements IDisposable
+    Inherits JobTest
 
     Private Const MN1 As String = "000000000100001", MN2 As String = "000000000100002"
     Private Const SP3 As String = "000000000100003", SP4 As String = "000000000100004"
-
-    Public Sub New()
-        ResetData()
-    End Sub
-
-    Public Sub Dispose() Implements IDisposable.Dispose
-        CloseWindows()
-    End Sub
 
     Private Shared Function Copies(branch As String, printerName As String, distribution As Boolean, warehouse As Boolean, customer As Boolean) As BranchPrintSettings
         Return New BranchPrintSettings With {.BranchCode = branch, .PrinterName = printerName, .PrintDistribution = distribution,

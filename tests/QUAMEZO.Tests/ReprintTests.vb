@@ -1,14 +1,6 @@
 ''' <summary>The Manual Reprint form: printed invoices go to history and come back in the next batch.</summary>
 Public Class ReprintTests
-    Implements IDisposable
-
-    Public Sub New()
-        ResetData()
-    End Sub
-
-    Public Sub Dispose() Implements IDisposable.Dispose
-        CloseWindows()
-    End Sub
+    Inherits JobTest
 
     <Fact>
     Public Sub ASentInvoiceMovesToHistoryAndIsPrintedAgainInTheNextBatch()
@@ -29,6 +21,8 @@ Public Class ReprintTests
         Assert.All(history.Rows.Cast(Of DataRow)(), Sub(row) Assert.False(IsDBNull(row("DateTimeDeleted"))))
 
         reprint.Close()
+        Assert.True(mainWindow.Timer1.Enabled)
+        Assert.Equal("5 Minutes", mainWindow.TextBox3.Text)
         mainWindow.Button1.PerformClick()
 
         Assert.Equal(2, CurrentBatch())

@@ -3,15 +3,7 @@
 ''' interval and branch rules Form1 and its queue follow.
 ''' </summary>
 Public Class SettingsTests
-    Implements IDisposable
-
-    Public Sub New()
-        ResetData()
-    End Sub
-
-    Public Sub Dispose() Implements IDisposable.Dispose
-        CloseWindows()
-    End Sub
+    Inherits JobTest
 
     Private Shared Sub SignIn(login As AdminLogin, userName As String, password As String)
         login.TextBoxUsername.Text = userName

@@ -7,16 +7,12 @@ Imports System.Reflection
 ''' settings (http://127.0.0.1:8089/printingupdate/update.xml), and the countdown.
 ''' </summary>
 Public Class StartTests
-    Implements IDisposable
+    Inherits JobTest
 
     Private updateServer As HttpListener
 
-    Public Sub New()
-        ResetData()
-    End Sub
-
-    Public Sub Dispose() Implements IDisposable.Dispose
-        CloseWindows()
+    Public Overrides Sub Dispose()
+        MyBase.Dispose()
         If updateServer IsNot Nothing Then updateServer.Close()
     End Sub
 

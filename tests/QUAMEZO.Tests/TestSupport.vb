@@ -134,3 +134,17 @@ Public Module TestSupport
     End Function
 
 End Module
+
+''' <summary>A job test: it starts from the sample data alone and closes the windows it opened.</summary>
+Public MustInherit Class JobTest
+    Implements IDisposable
+
+    Protected Sub New()
+        ResetData()
+    End Sub
+
+    Public Overridable Sub Dispose() Implements IDisposable.Dispose
+        CloseWindows()
+    End Sub
+
+End Class
