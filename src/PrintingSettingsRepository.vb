@@ -60,11 +60,13 @@ Public Module PrintingSettingsRepository
 
     ''' <summary>The saved branches and the branches of the printed invoices, each once, in order.</summary>
     Public Function GetKnownBranches() As List(Of String)
-        Dim branches As New SortedSet(Of String)(GetBranchSettings().Keys, StringComparer.OrdinalIgnoreCase)
+        Dim branches As New SortedSet(Of String)(StringComparer.OrdinalIgnoreCase)
 
         Using connection As SqlConnection = CreateGBDataConnection()
             connection.Open()
-            Using command As New SqlCommand("SELECT DISTINCT Branch FROM [GBDATA].[dbo].[INVOICE_PRINTED_DETAILS] WHERE Branch IS NOT NULL", connection)
+            Using command As New SqlCommand("SELECT BranchCode FROM [GBDATA].[dbo].[PRINT_SETTINGS_BRANCH] WHERE ComputerName = @ComputerName " &
+                                            "UNION SELECT Branch FROM [GBDATA].[dbo].[INVOICE_PRINTED_DETAILS] WHERE Branch IS NOT NULL", connection)
+                command.Parameters.AddWithValue("@ComputerName", CurrentComputerName())
                 Using reader As SqlDataReader = command.ExecuteReader()
                     While reader.Read()
                         Dim branch As String = reader(0).ToString().Trim()
