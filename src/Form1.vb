@@ -390,6 +390,7 @@ ORDER BY ATD.Invoice", invoiceSysA, ADODB.CursorTypeEnum.adOpenStatic, ADODB.Loc
         Catch ex As Exception
             objcon.Close()
             Console.WriteLine("Error marking invoice as printed: " & ex.Message)
+            Throw
         End Try
     End Sub
     Sub MarkInvoiceAsFailed(invoiceNumber As String, invoiceDate As Date, branch As String)
@@ -412,6 +413,7 @@ ORDER BY ATD.Invoice", invoiceSysA, ADODB.CursorTypeEnum.adOpenStatic, ADODB.Loc
         Catch ex As Exception
             objcon.Close()
             Console.WriteLine("Error marking invoice as failed: " & ex.Message)
+            Throw
         End Try
     End Sub
 
@@ -435,6 +437,7 @@ ORDER BY ATD.Invoice", invoiceSysA, ADODB.CursorTypeEnum.adOpenStatic, ADODB.Loc
         Catch ex As Exception
             objcon.Close()
             Console.WriteLine("Error marking invoice as queued: " & ex.Message)
+            Throw
         End Try
     End Sub
 

@@ -231,7 +231,7 @@ Namespace InvPrintDataTableAdapters
                 "TOTAL_SSTV, TOTAL_VES, TOTAL_ZRS, "&Global.Microsoft.VisualBasic.ChrW(13)&Global.Microsoft.VisualBasic.ChrW(10)&"TOTAL_TSWV, TOTAL_12PVAT, TOTA"& _ 
                 "L_GROSS, "&Global.Microsoft.VisualBasic.ChrW(13)&Global.Microsoft.VisualBasic.ChrW(10)&"(SELECT SUM"& _ 
                 "(TOTAL_DISC1) FROM GBDATA.dbo.INVOICE_PRINTED_DETAILS IPD1 WITH (NOLOCK) WHERE "& _ 
-                "IPD1.Invoice = @invoice AND IPD1.InvoiceDate = InvoiceDate) AS TOTAL_DISC1, "&Global.Microsoft.VisualBasic.ChrW(13)&Global.Microsoft.VisualBasic.ChrW(10)&"TOTAL_DI"& _ 
+                "IPD1.Invoice = @invoice AND IPD1.InvoiceDate = GBDATA.dbo.INVOICE_PRINTED_DETAILS.InvoiceDate) AS TOTAL_DISC1, "&Global.Microsoft.VisualBasic.ChrW(13)&Global.Microsoft.VisualBasic.ChrW(10)&"TOTAL_DI"& _ 
                 "SCA, TOTAL_DISCB, TOTAL_NET, Text, Register, TrnYear, TrnMonth, "&Global.Microsoft.VisualBasic.ChrW(13)&Global.Microsoft.VisualBasic.ChrW(10)&"BatchNumber, SalesOrder, O"& _ 
                 "rderQty, ShipQty, Email, CustomerName, "&Global.Microsoft.VisualBasic.ChrW(13)&Global.Microsoft.VisualBasic.ChrW(10)&"Shipping"& _ 
                 "Instruction, AccDisc, PrintArea, AC.[Whtflag], "&Global.Microsoft.VisualBasic.ChrW(13)&Global.Microsoft.VisualBasic.ChrW(10)&Global.Microsoft.VisualBasic.ChrW(13)&Global.Microsoft.VisualBasic.ChrW(10)&"--"& _ 

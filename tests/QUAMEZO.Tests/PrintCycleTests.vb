@@ -94,12 +94,16 @@ Public Class PrintCycleTests
     Public Sub SelectingAnInvoiceShowsItsLinesAsPreviewCopy()
         Dim mainWindow As Form1 = OpenMainWindow()
         mainWindow.Button1.PerformClick()
+        ' Each line's discount total sums only the lines of its own invoice date.
+        Execute("UPDATE INVOICE_PRINTED_DETAILS SET TOTAL_DISC1 = 1.5 WHERE Invoice = @p0", MN2)
+        Execute("UPDATE INVOICE_PRINTED_DETAILS SET InvoiceDate = @p1 WHERE Invoice = @p0 AND StockCode = 'SVC-DELIV'", MN2, New Date(2020, 1, 2))
 
         mainWindow.ListBox1.SelectedItem = MN2
 
         Dim lines As DataTable = mainWindow.InvPrintData.INVOICE_PRINTED_DETAILS
         Assert.Equal({"CETI10", "SVC-DELIV"}, lines.Rows.Cast(Of DataRow)().Select(Function(row) row("StockCode").ToString()))
         Assert.All(lines.Rows.Cast(Of DataRow)(), Sub(row) Assert.Equal(MN2, row("Invoice").ToString()))
+        Assert.All(lines.Rows.Cast(Of DataRow)(), Sub(row) Assert.Equal(1.5D, CDec(row("TOTAL_DISC1"))))
         Assert.Equal("Preview Copy", mainWindow.ReportViewer1.LocalReport.GetParameters()("Copy").Values(0))
     End Sub
 
