@@ -121,7 +121,7 @@ Public Class Form1
         Return Nothing ' Return default if there's an error
     End Function
     Sub logSysA()
-        If invoiceSysA.State = 1 Then
+        If invoiceSysA.State = ADODB.ObjectStateEnum.adStateOpen Then
             invoiceSysA.Close()
         End If
         invoiceSysA.Open(My.Settings.SysproOleDbConnection)
@@ -129,7 +129,7 @@ Public Class Form1
     Sub invalidDetailCheck()
         logSysA()
 
-        If invalidinvoicelist.State = 1 Then
+        If invalidinvoicelist.State = ADODB.ObjectStateEnum.adStateOpen Then
             invalidinvoicelist.Close()
         End If
 
@@ -304,7 +304,7 @@ ORDER BY ATD.Invoice
     Sub invoiceDetailCheck()
 
         logSysA()
-        If detailedinvoicelist.State = 1 Then
+        If detailedinvoicelist.State = ADODB.ObjectStateEnum.adStateOpen Then
             detailedinvoicelist.Close()
         End If
 
@@ -762,7 +762,7 @@ order by SalesOrderLine", objcon)
 
     Sub LogCon()
 
-        If invoicelistdata.State = 1 Then
+        If invoicelistdata.State = ADODB.ObjectStateEnum.adStateOpen Then
             invoicelistdata.Close()
         End If
         invoicelistdata.Open(My.Settings.GBDataOleDbConnection)
@@ -870,7 +870,7 @@ order by SalesOrderLine", objcon)
         Dim addedInvoices As New HashSet(Of String)(StringComparer.OrdinalIgnoreCase)
 
         LogCon()
-        If invoicelistrecord.State = 1 Then
+        If invoicelistrecord.State = ADODB.ObjectStateEnum.adStateOpen Then
             invoicelistrecord.Close()
         End If
 

@@ -28,13 +28,17 @@ Namespace ADODB
         adParamInput = 1
     End Enum
 
+    Public Enum ObjectStateEnum
+        adStateClosed = 0
+        adStateOpen = 1
+    End Enum
+
     Public Class Connection
         Friend Sql As SqlConnection
 
-        ' adStateOpen (1) or adStateClosed (0)
         Public ReadOnly Property State As Integer
             Get
-                Return If(Sql Is Nothing, 0, 1)
+                Return If(Sql Is Nothing, ObjectStateEnum.adStateClosed, ObjectStateEnum.adStateOpen)
             End Get
         End Property
 
@@ -139,7 +143,7 @@ Namespace ADODB
 
         Public ReadOnly Property State As Integer
             Get
-                Return If(Rows Is Nothing, 0, 1)
+                Return If(Rows Is Nothing, ObjectStateEnum.adStateClosed, ObjectStateEnum.adStateOpen)
             End Get
         End Property
 
