@@ -13,7 +13,7 @@ Public Class Form1
     Public detailedinvoicelist As New ADODB.Recordset
     Public invoiceSysA As New ADODB.Connection
     Private isPrintingResume As Boolean = False
-    Private printIntervalMinutes As Integer = 5
+    Private printIntervalMinutes As Integer = PrintingSettingsRepository.DefaultPrintIntervalMinutes
     Private isConfigurationOpen As Boolean = False
     Private printCycleBusy As Boolean = False
     Public invoiceInfoDict As New Dictionary(Of String, (InvoiceDate As DateTime, Branch As String))
@@ -62,7 +62,7 @@ Public Class Form1
 
     Public Function GetConfiguredIntervalMinutes() As Integer
         If printIntervalMinutes <= 0 Then
-            printIntervalMinutes = 5
+            printIntervalMinutes = PrintingSettingsRepository.DefaultPrintIntervalMinutes
         End If
 
         Return printIntervalMinutes

@@ -6,7 +6,7 @@ Imports System.Data.SqlClient
 ''' </summary>
 Public Module PrintingSettingsRepository
 
-    Private Const DefaultPrintIntervalMinutes As Integer = 5
+    Friend Const DefaultPrintIntervalMinutes As Integer = 5
 
     Public Function CreateGBDataConnection() As SqlConnection
         Return New SqlConnection(My.Settings.SSLDOT7)
