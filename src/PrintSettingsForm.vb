@@ -31,12 +31,11 @@ Public Class PrintSettingsForm
     End Sub
 
     Private Sub LoadInstalledPrinters()
-        Dim printerCombo As DataGridViewComboBoxColumn = DirectCast(DataGridViewBranches.Columns("ColumnPrinter"), DataGridViewComboBoxColumn)
-        printerCombo.Items.Clear()
-        printerCombo.Items.Add("(Windows Default)")
+        ColumnPrinter.Items.Clear()
+        ColumnPrinter.Items.Add("(Windows Default)")
 
         For Each printerName As String In System.Drawing.Printing.PrinterSettings.InstalledPrinters
-            printerCombo.Items.Add(printerName)
+            ColumnPrinter.Items.Add(printerName)
         Next
     End Sub
 
@@ -65,12 +64,11 @@ Public Class PrintSettingsForm
         ' An empty printer name shows as "(Windows Default)". Save maps it back to "", so the text
         ' here, in LoadInstalledPrinters and in BuildSettingsFromGrid must match.
         Dim printerName As String = If(String.IsNullOrWhiteSpace(setting.PrinterName), "(Windows Default)", setting.PrinterName)
-        Dim printerCombo As DataGridViewComboBoxColumn = DirectCast(DataGridViewBranches.Columns("ColumnPrinter"), DataGridViewComboBoxColumn)
 
         ' A combo cell whose value is not in Items raises a DataError, so a saved printer that is
         ' no longer installed is added to the list.
-        If Not printerCombo.Items.Contains(printerName) Then
-            printerCombo.Items.Add(printerName)
+        If Not ColumnPrinter.Items.Contains(printerName) Then
+            ColumnPrinter.Items.Add(printerName)
         End If
 
         Dim rowIndex As Integer = DataGridViewBranches.Rows.Add()
